@@ -22,4 +22,13 @@ Partial Friend NotInheritable Class MySettings
         End Get
     End Property
 End Class
+
+<Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+Friend Module MySettingsProperty
+    Friend ReadOnly Property Settings() As MySettings
+        Get
+            Return MySettings.Default
+        End Get
+    End Property
+End Module
 End Namespace
