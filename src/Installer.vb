@@ -34,9 +34,11 @@ Public Class Installer
                 frmProgress.Show()
                 frmProgress.Refresh()
 
-                Dim wc As New Net.WebClient()
+                Using wc As New Net.WebClient()
 
-                wc.DownloadFile(New Uri(My.Settings.MsiUrl), localMsi.FullName)
+                    wc.DownloadFile(New Uri(My.Settings.MsiUrl), localMsi.FullName)
+
+                End Using
 
                 frmProgress.Close()
 
@@ -67,20 +69,22 @@ Public Class Installer
                 System.Threading.Thread.Sleep(1000)
             Loop
 
-            If 0 <> ps.ExitCode Then Exit Sub
+            If 0 <> ps.ExitCode AndAlso 3010 <> ps.ExitCode Then Exit Sub
 
             Dim subKey As String = "Software\JalnorexSoftware\IEModeSetting"
 
-            Dim regKey As RegistryKey = RegistryKey.
+            Using regKey As RegistryKey = RegistryKey.
               OpenBaseKey(RegistryHive.LocalMachine,
                             RegistryView.Registry32).
               OpenSubKey(subKey, False)
 
-            If Not regKey Is Nothing Then
+                If Not regKey Is Nothing Then
 
-                Process.Start(Path.Combine(regKey.GetValue("InstallPosition", String.Empty).ToString(), "MimerixIEModeSetting.exe"), "/s")
+                    Process.Start(Path.Combine(regKey.GetValue("InstallPosition", String.Empty).ToString(), "MimerixIEModeSetting.exe"), "/s")
 
-            End If
+                End If
+
+            End Using
 
         Catch ex As Exception
 

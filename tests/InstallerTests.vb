@@ -5,7 +5,6 @@ Public Class InstallerTests
     Private ReadOnly Log As String = Path.Combine(Path.GetTempPath(), "IEModeSetting", "MimerixIEModeSetting.log")
     Private ProgressShown As Boolean
 
-    ' Serves body (Nothing: 404) as MsiUrl; returns the message shown.
     Private Function Run(body As Byte()) As String
         If File.Exists(Log) Then File.Delete(Log)
         WelveVan.Installer.My.MySettings.Default("MsiUrl") = "http://127.0.0.1:8766/WelveVanSetup.msi"
