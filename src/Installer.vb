@@ -46,15 +46,15 @@ Public Class Installer
 
         Catch ex As Exception
 
-            Dim exction As Exception
+            Dim cause As Exception
 
             If ex.InnerException Is Nothing Then
-                exction = ex
+                cause = ex
             Else
-                exction = ex.InnerException
+                cause = ex.InnerException
             End If
 
-            ShowMsg($"インストール準備中にエラーが発生しました。インターネット接続状況を確認してください。{vbCrLf}{vbCrLf}{exction.Message}", MsgBoxStyle.Information)
+            ShowMsg($"インストール準備中にエラーが発生しました。インターネット接続状況を確認してください。{vbCrLf}{vbCrLf}{cause.Message}", MsgBoxStyle.Information)
             Exit Sub
 
         End Try
